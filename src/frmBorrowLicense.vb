@@ -15,7 +15,7 @@ Public Class frmBorrowLicense
     ''' </summary>
     Public Shared resMsg As String = Nothing
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmBorrowLicense_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Both lmborrow and lmutil are run from this folder, so they must sit beside the
         ' executable.
         dir = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
