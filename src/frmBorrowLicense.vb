@@ -233,14 +233,14 @@ Public Class frmBorrowLicense
                 If GetProduct(foldername) = "Skip" Then
                     Continue For ' Skip the product
                 Else
-                    Dim flm_vers As New Text.StringBuilder(200)
+                    Dim checkOutMessage As New Text.StringBuilder(200)
                     FlexAppProgram.Initialize()
-                    stat = FlexAppProgram.CheckOut(GetProduct(foldername), flm_vers)
-                    FlexAppProgram.flexMsg = flm_vers.ToString()
+                    stat = FlexAppProgram.CheckOut(GetProduct(foldername), checkOutMessage)
+                    FlexAppProgram.flexMsg = checkOutMessage.ToString()
                     If stat = 0 Then
                         resMsg = resMsg & "License checkout was successful." & vbCrLf
                     Else
-                        resMsg = resMsg & "There was an error checking out the license." & vbCrLf & flm_vers.ToString() & vbCrLf
+                        resMsg = resMsg & "There was an error checking out the license." & vbCrLf & checkOutMessage.ToString() & vbCrLf
                     End If
                 End If
             End If
