@@ -8,7 +8,7 @@ Imports FlexBorrowOrReturnLicense.FlexLicense
 Public Class frmBorrowLicense
     Public Shared dir As String = Nothing
     Public Shared selDate As String = Nothing
-    Public Shared strg As String = Nothing
+    Public Shared cmdOutput As String = Nothing
     Public Shared stat As Integer = 0
     ''' <summary>
     ''' resMsg keeps its text across clicks. Only btnReturn_Click clears it.
@@ -68,13 +68,13 @@ Public Class frmBorrowLicense
 
                         ' Output is read before WaitForExit. Otherwise cmd could block on a full
                         ' output pipe while this thread waits for it.
-                        strg = mystreamreader.ReadToEnd
+                        cmdOutput = mystreamreader.ReadToEnd
                         myProcess.WaitForExit()
                     End Using
 
-                    If Not strg = Nothing Then
-                        If strg.Contains("Setting LM_BORROW=") Then
-                            Dim strSplit1() As String = Split(strg, "Setting LM_BORROW=")
+                    If Not cmdOutput = Nothing Then
+                        If cmdOutput.Contains("Setting LM_BORROW=") Then
+                            Dim strSplit1() As String = Split(cmdOutput, "Setting LM_BORROW=")
                             ' The message is the text between the marker and the next "C:\". If no
                             ' "C:\" follows, fileString stays Nothing.
                             If strSplit1(1).Contains("C:\") Then
@@ -83,7 +83,7 @@ Public Class frmBorrowLicense
                                 fileString = "BORROW LICENSE WAS SUCCESSFUL: " & strSplit2(0)
                             End If
                         Else
-                            MsgBox(errorMsg(1) & vbCrLf & strg, vbCritical, "Borrow Network License")
+                            MsgBox(errorMsg(1) & vbCrLf & cmdOutput, vbCritical, "Borrow Network License")
                             TerminateLicense()
                             Exit Sub
                         End If
@@ -146,15 +146,15 @@ Public Class frmBorrowLicense
                         Next
                         myStreamWriter.WriteLine("exit")
 
-                        strg = mystreamreader.ReadToEnd
+                        cmdOutput = mystreamreader.ReadToEnd
                         myProcess.WaitForExit()
                     End Using
 
-                    If Not strg = Nothing Then
+                    If Not cmdOutput = Nothing Then
                         ' The output is lowercased, so the marker and the "c:\" below must be
                         ' matched in lowercase.
-                        If strg.ToLower().Contains("all rights reserved.") Then
-                            Dim strSplit1() As String = Split(strg.ToLower(), "all rights reserved.")
+                        If cmdOutput.ToLower().Contains("all rights reserved.") Then
+                            Dim strSplit1() As String = Split(cmdOutput.ToLower(), "all rights reserved.")
                             ' strSplit1(2) is the text after the second "all rights reserved.", so
                             ' at least two must appear. With only one, the index throws and the
                             ' Catch below only logs it.
@@ -164,7 +164,7 @@ Public Class frmBorrowLicense
                                 fileString = "RETURN LICENSE WAS SUCCESSFUL: " & strSplit2(0)
                             End If
                         Else
-                            MsgBox(errorMsg(5) & vbCrLf & strg, vbCritical, "Borrow Network License")
+                            MsgBox(errorMsg(5) & vbCrLf & cmdOutput, vbCritical, "Borrow Network License")
                             Exit Sub
                         End If
                     Else

@@ -17,7 +17,7 @@ Public Class FormTests
         Directory.CreateDirectory(Path.Combine(workFolder, PluginFolder))
         Environment.CurrentDirectory = workFolder
         frmBorrowLicense.stat = 0
-        frmBorrowLicense.strg = Nothing
+        frmBorrowLicense.cmdOutput = Nothing
         frmBorrowLicense.resMsg = Nothing
         form.Show()
     End Sub
@@ -73,7 +73,7 @@ Public Class FormTests
         Assert.NotEqual(0, frmBorrowLicense.stat)
         Assert.Contains("There was an error checking out the license.", frmBorrowLicense.resMsg)
         Assert.Contains("""CSTP""", frmBorrowLicense.resMsg)
-        Assert.Null(frmBorrowLicense.strg)
+        Assert.Null(frmBorrowLicense.cmdOutput)
     End Sub
 
     <Fact>
@@ -82,7 +82,7 @@ Public Class FormTests
         Dim lastDay As Date = Date.Today.AddDays(3)
         CType(form.Controls.Find("MonthCalendar1", True)(0), MonthCalendar).SetDate(lastDay)
         Click("btnBorrow")
-        Assert.Contains("lmborrow FLEXRTC " & lastDay.ToString("dd-MMM-yyyy"), frmBorrowLicense.strg)
+        Assert.Contains("lmborrow FLEXRTC " & lastDay.ToString("dd-MMM-yyyy"), frmBorrowLicense.cmdOutput)
         Assert.Matches("BORROW LICENSE WAS SUCCESSFUL: .*FLEXRTC:" & lastDay.ToString("dd-MMM-yyyy"), frmBorrowLicense.resMsg)
     End Sub
 
@@ -98,7 +98,7 @@ Public Class FormTests
                 acad.Kill()
             End Try
         End Using
-        Assert.Null(frmBorrowLicense.strg)
+        Assert.Null(frmBorrowLicense.cmdOutput)
     End Sub
 
     <Fact>
@@ -106,7 +106,7 @@ Public Class FormTests
         AddPlugins("RTCL_STYLESTP.bundle")
         Environment.SetEnvironmentVariable("FLEXRTC_License_File", "27000@localhost")
         Click("btnReturn")
-        Assert.Contains("lmutil lmborrow -return -c 27000@localhost CSTP", frmBorrowLicense.strg)
+        Assert.Contains("lmutil lmborrow -return -c 27000@localhost CSTP", frmBorrowLicense.cmdOutput)
         Assert.Matches("RETURN LICENSE WAS SUCCESSFUL: \s*license server 27000@localhost refused .*""cstp""", frmBorrowLicense.resMsg)
     End Sub
 
@@ -115,6 +115,6 @@ Public Class FormTests
         AddPlugins("RTCL_STYLESTP.bundle")
         Environment.SetEnvironmentVariable("FLEXRTC_License_File", "")
         Click("btnReturn")
-        Assert.Null(frmBorrowLicense.strg)
+        Assert.Null(frmBorrowLicense.cmdOutput)
     End Sub
 End Class
