@@ -47,7 +47,7 @@ Public Class frmBorrowLicense
                 MsgBox(errorMsg(3), vbCritical, "Borrow Network License")
             Else
                 Try
-                    Dim fileString As String = Nothing
+                    Dim successMessage As String = Nothing
                     Using myProcess As Process = New Process With {
                             .StartInfo = New ProcessStartInfo("cmd.exe") With {
                         .UseShellExecute = False,
@@ -76,11 +76,11 @@ Public Class frmBorrowLicense
                         If cmdOutput.Contains("Setting LM_BORROW=") Then
                             Dim strSplit1() As String = Split(cmdOutput, "Setting LM_BORROW=")
                             ' The message is the text between the marker and the next "C:\". If no
-                            ' "C:\" follows, fileString stays Nothing.
+                            ' "C:\" follows, successMessage stays Nothing.
                             If strSplit1(1).Contains("C:\") Then
                                 Dim strSplit2() As String = Split(strSplit1(1), "C:\")
                                 resMsg = resMsg & vbCrLf & vbCrLf & "BORROW LICENSE WAS SUCCESSFUL: " & strSplit2(0) & vbCrLf
-                                fileString = "BORROW LICENSE WAS SUCCESSFUL: " & strSplit2(0)
+                                successMessage = "BORROW LICENSE WAS SUCCESSFUL: " & strSplit2(0)
                             End If
                         Else
                             MsgBox(errorMsg(1) & vbCrLf & cmdOutput, vbCritical, "Borrow Network License")
@@ -100,7 +100,7 @@ Public Class frmBorrowLicense
                     InitializeLicense()
                     TerminateLicense()
 
-                    If resMsg.Contains("BORROW LICENSE WAS SUCCESSFUL: ") Then MsgBox(fileString, vbInformation, "Borrow Network License")
+                    If resMsg.Contains("BORROW LICENSE WAS SUCCESSFUL: ") Then MsgBox(successMessage, vbInformation, "Borrow Network License")
                 Catch ex As Exception
                     Console.WriteLine(ex)
                 End Try
@@ -123,7 +123,7 @@ Public Class frmBorrowLicense
                 Exit Sub
             Else
                 Try
-                    Dim fileString As String = Nothing
+                    Dim successMessage As String = Nothing
                     Using myProcess As Process = New Process With {
                             .StartInfo = New ProcessStartInfo("cmd.exe") With {
                         .UseShellExecute = False,
@@ -161,7 +161,7 @@ Public Class frmBorrowLicense
                             If strSplit1(2).Contains("c:\") Then
                                 Dim strSplit2() As String = Split(strSplit1(2), "c:\")
                                 resMsg = resMsg & vbCrLf & vbCrLf & "RETURN LICENSE WAS SUCCESSFUL: " & strSplit2(0) & vbCrLf
-                                fileString = "RETURN LICENSE WAS SUCCESSFUL: " & strSplit2(0)
+                                successMessage = "RETURN LICENSE WAS SUCCESSFUL: " & strSplit2(0)
                             End If
                         Else
                             MsgBox(errorMsg(5) & vbCrLf & cmdOutput, vbCritical, "Borrow Network License")
@@ -176,7 +176,7 @@ Public Class frmBorrowLicense
                         ' Proper case would change the quoted name, so the part between the first
                         ' two quotes is uppercased again, e.g. "cstp" is shown as "CSTP". Fewer
                         ' than two quotes throws. Text after a third quote is dropped.
-                        Dim properString As String = StrConv(fileString, vbProperCase)
+                        Dim properString As String = StrConv(successMessage, vbProperCase)
                         Dim strSplit2() As String = Split(properString, Chr(34))
                         MsgBox(strSplit2(0) & Chr(34) & strSplit2(1).ToUpper() & Chr(34) & strSplit2(2), vbInformation, "Borrow Network License")
                     End If
